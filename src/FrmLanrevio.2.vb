@@ -8,13 +8,6 @@ Imports Microsoft.Office.Interop
 Partial Public Class FrmLanrevio
     Inherits System.Windows.Forms.Form
 
-    Dim PackagesFile_Name_and_Extention As String
-
-    Dim InvoiceFile_Name_and_Extention As String
-
-    Dim PackagesIsFieldMapped As Boolean
-    Dim InvoiceIsFieldMapped As Boolean
-
     Private Sub LoadTheTimerSetting(ByVal TimerSetUpFileNameTxt As String)
         Dim Timer As String
         Dim FileLoc As String

@@ -5,25 +5,6 @@ Imports System.IO
 
 Partial Public Class FrmLanrevio
     Inherits System.Windows.Forms.Form
-    ''' <summary>
-    ''' These hold uppercased YES or NO. An empty setting becomes NO when loaded.
-    ''' </summary>
-    Private Shipment_First_row_contains_column_names As String
-    Private Invoice_First_row_contains_column_names As String
-    Private ShipmentRemoveChar As String
-    Private PackagesRemoveChar As String
-
-    Private PackagesCopyOriginalFiles As String
-
-    Private ShipmentFiles_in_backup As String
-    Private PackagesFiles_in_backup As String
-    Private InvoiceFiles_in_backup As String
-
-    Private PackagesDeleteOriginalFiles As String
-    Private InvoiceDeleteOriginalFiles As String
-
-    Private Append_To_OrderTxt As String
-    Private OrderTxtDate As String
 
     Private Function LoadSettingFromSchema() As Boolean
 

@@ -60,6 +60,9 @@ Partial Public Class FrmLanrevio
     Friend WithEvents txt_Input_Path As System.Windows.Forms.TextBox
     Dim UserMadeSomeChanges As Boolean = False
     Dim ConnDBF As ADODB.Connection = New ADODB.ConnectionClass
+    ''' <summary>
+    ''' These hold uppercased YES or NO. An empty setting becomes NO when loaded.
+    ''' </summary>
     Dim RunProcess, RunTheProcessAt As String, Shipment_First_row_contains_column_names As String = "NO"
     Dim Packages_First_row_contains_column_names As String = "NO", Invoice_First_row_contains_column_names As String = "NO"
     Dim ShipmentFile_Name_and_Extention, ShipmentDelimited As String, ShipmentRemoveChar As String = "", PackagesRemoveChar As String = ""

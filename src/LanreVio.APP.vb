@@ -4,9 +4,6 @@ Imports ADODB
 Partial Public Class FrmLanrevio
     Inherits System.Windows.Forms.Form
 
-    Private ShipmentDelimited As String
-    Private PackagesDelimited As String
-
     ''' <summary>
     ''' Sends each line or row to the loader picked by ProcessFile; any value other than "Shipment"
     ''' or "Packages" goes to the invoice loader.

@@ -1,0 +1,42 @@
+Public Class PurgeTests
+    Implements IDisposable
+
+    Private Shared Sub Insert(ByVal Connection As ADODB.Connection, ByVal Id As String, ByVal Day As Date)
+        Connection.Execute("Insert into Shipment(SHIPMENTID,REFERENCE1,REFERENCE9) Values('" & Id & "','" & Id & "','" & Day.ToString("MM/dd/yyyy") & "')")
+        Connection.Execute("Insert into Package(SHIPMENTID,WGT) Values('" & Id & "','2')")
+        Connection.Execute("Insert into Invoice(SHIPMENTID,PART_NUM) Values('" & Id & "','A')")
+    End Sub
+
+    <Fact>
+    Public Sub StartDeletesOldShipmentsWithTheirRowsAndBackupFiles()
+        Prepare("[DELETE OLD SHIPMENTS]=30")
+        Dim Connection As New ADODB.Connection
+        Connection.Open("Data Source=" & Destination)
+        Insert(Connection, "1001", Now.AddDays(-31))
+        Insert(Connection, "1002", Now.AddDays(-29))
+        Connection.Close()
+        Dim Backup As String = Path.Combine(Destination, "Backup")
+        Directory.CreateDirectory(Backup)
+        Dim OldFile As String = Path.Combine(Backup, "SSHIP1_" & Now.AddDays(-31).ToString("MMddyyyy") & "_10301599.TXT")
+        Dim NewFile As String = Path.Combine(Backup, "SSHIP2_" & Now.AddDays(-29).ToString("MMddyyyy") & "_10301599.TXT")
+        File.WriteAllText(OldFile, "")
+        File.WriteAllText(NewFile, "")
+
+        Using Main As FrmLanrevio = Start()
+            Assert.True(Main.Visible)
+        End Using
+
+        Assert.Empty(Messages)
+        For Each Table As String In {"Shipment", "Package", "Invoice"}
+            Assert.Equal({"1002"}, Column(Table, "SHIPMENTID"))
+            ' Packed: the deleted rows are gone from the file, not only marked.
+            Assert.Equal(1, BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(Destination, Table & ".DBF")), 4))
+        Next
+        Assert.False(File.Exists(OldFile))
+        Assert.True(File.Exists(NewFile))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CleanUp()
+    End Sub
+End Class

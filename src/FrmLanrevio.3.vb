@@ -318,9 +318,9 @@ Partial Public Class FrmLanrevio
     Private Function RetrieveFileNameNoExtensionNoPath(ByVal PathAndFileNameWithExtension As String, ByVal TypeOfFileSHP As Char) As String
         Dim tempFile() As String
 
-        ' Only "\" is treated as a separator, so the last segment is the file name with its
-        ' extension.
-        tempFile = Split(PathAndFileNameWithExtension, "\")
+        ' Only the system's directory separator is treated as a separator, so the last segment is
+        ' the file name with its extension.
+        tempFile = Split(PathAndFileNameWithExtension, System.IO.Path.DirectorySeparatorChar)
         RetrieveFileNameNoExtensionNoPath = tempFile(UBound(tempFile))
 
         ' Dropping the last four characters assumes a dot plus a three-letter extension.

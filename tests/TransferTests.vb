@@ -122,6 +122,18 @@ Public Class TransferTests
         Assert.True(File.Exists(Path.Combine(Source, "SHIP1.TXT")))
     End Sub
 
+    <Fact>
+    Public Sub ImportsTheRowsOfTheFirstSheetOfAnXlsWorkbook()
+        Prepare("[CREATE ORDER.TXT]=NO", "[SHIPMENT FILE NAME AND EXTENTION]=*.xls")
+        File.Copy(Repo("tests", "data", "Shipments.xls"), Path.Combine(Source, "Shipments.xls"))
+        Transfer().Dispose()
+        Assert.Empty(Messages)
+        Assert.Equal({"1001", "1002", "1003"}, Column("Shipment", "REFERENCE1"))
+        Assert.Equal({"ACME", "Zenith", "Orbit"}, Column("Shipment", "ST_NAME"))
+        Assert.Equal({"12.5", "3", "7.25"}, Column("Shipment", "TOT_WGT"))
+        Assert.Single(Backup("SShipments_" & Now.ToString("MMddyyyy") & "_????????.xls"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CleanUp()
     End Sub

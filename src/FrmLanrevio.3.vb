@@ -100,7 +100,7 @@ Partial Public Class FrmLanrevio
                             If Trim(SettingArray(1)) = "" Or UCase(Trim(SettingArray(1))) = "TODAY" Then
                                 OrderTxtDate = Format(Now(), "MM/dd/yyyy")
                             Else
-                                OrderTxtDate = Format(Trim(SettingArray(1)), "MM/dd/yyyy")
+                                OrderTxtDate = Format(CDate(Trim(SettingArray(1))), "MM/dd/yyyy")
                             End If
                         Case "[ORDER.TXT DELIMITED CHAR]"
                             lineSetting = sr.ReadLine

@@ -59,11 +59,12 @@ Partial Public Class FrmLanrevio
         Next
 
         If Run_Days And RunAtOrFrequently = "AT" Then
-            ' T_AT needs at least 96 "HH:mm" entries. An exact minute match runs only when checked
-            ' within that minute.
+            ' T_AT needs at least 96 entries. The list writes 1:00 to 9:45 without a leading zero, so
+            ' each entry is padded to "HH:mm". An exact minute match runs only when checked within
+            ' that minute.
             For I = 0 To 95
 
-                If Trim(Format(Now, "HH:mm")) = Trim(T_AT(I)) Then
+                If Trim(Format(Now, "HH:mm")) = Trim(T_AT(I)).PadLeft(5, "0"c) Then
 
                     Run_AT = True
                 End If

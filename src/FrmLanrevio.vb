@@ -90,7 +90,7 @@ Partial Public Class FrmLanrevio
     Dim RunAtOrFrequently, Exclude_Time, DPicker_StartTime, DPicker_EndTime As String
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents CreateOrderTxt As System.Windows.Forms.CheckBox
-    Public Shared TimerSetUpFileName As String
+    Public Shared TimerSetUpFileName As String = "TimerSetting.txt"
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox

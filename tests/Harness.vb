@@ -10,9 +10,11 @@ Module Harness
     Public ReadOnly Source As String = Path.Combine(Root, "in")
     Public ReadOnly Destination As String = Path.Combine(Root, "out")
     Public ReadOnly Messages As New List(Of String)
-    ' What to do with the next dialog of the program (not a message box) once it is open.
-    Public OnDialog As Action(Of Form)
+    ' What to do with a dialog of the program (not a message box) while it is open: a step a tick.
+    Public ReadOnly Steps As New Queue(Of Action(Of Form))
+    Private Busy As Boolean
     Private WithEvents Watcher As New Timer With {.Interval = 100}
+    Private WithEvents Driver As New Timer With {.Interval = 100}
 
     Function Repo(ParamArray Parts() As String) As String
         Dim Folder As String = AppDomain.CurrentDomain.BaseDirectory
@@ -43,6 +45,7 @@ Module Harness
         Next
         File.WriteAllLines(Beside("MiscSetting.sch"), Lines)
         Watcher.Start()
+        Driver.Start()
     End Sub
 
     Function Start() As FrmLanrevio
@@ -52,8 +55,24 @@ Module Harness
         Return Main
     End Function
 
+    ' A shipment line with every mapped field: ID, name, address, city, postal, country, phone,
+    ' weight, service, contact.
+    Function Shipment(ByVal Id As String, ByVal Name As String) As String
+        Return Id & "," & Name & ",1 Main St,Springfield,12345,US,555-1234,12.5,01,Bob"
+    End Function
+
     Sub Drop(ByVal Name As String, ParamArray Lines() As String)
         File.WriteAllLines(Path.Combine(Source, Name), Lines)
+    End Sub
+
+    ' Statements run on the destination's tables through the ADODB stand-in.
+    Sub Run(ParamArray Statements() As String)
+        Dim Connection As New ADODB.Connection
+        Connection.Open("Data Source=" & Destination)
+        For Each Statement As String In Statements
+            Connection.Execute(Statement)
+        Next
+        Connection.Close()
     End Sub
 
     ' The values of one column in the rows of a table, through the ADODB stand-in.
@@ -70,13 +89,23 @@ Module Harness
         Return Values
     End Function
 
+    ' A click as a user's: a check box toggles first, then Click is raised.
+    Sub Click(ByVal Target As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {EventArgs.Empty})
+    End Sub
+
+    Sub Tick(ByVal Target As Timer)
+        GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {EventArgs.Empty})
+    End Sub
+
     Sub CleanUp()
         Watcher.Stop()
+        Driver.Stop()
         For Each Open As Form In Application.OpenForms.Cast(Of Form)().ToList()
             Open.Dispose()
         Next
         Messages.Clear()
-        OnDialog = Nothing
+        Steps.Clear()
         File.Delete(Beside("MiscSetting.sch"))
         File.Delete(Beside("TimerSetting.txt"))
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
@@ -87,11 +116,18 @@ Module Harness
             If Open.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(Open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Open)))
                 Open.Close()
-            ElseIf Open.Modal AndAlso OnDialog IsNot Nothing Then
-                Dim Act As Action(Of Form) = OnDialog
-                OnDialog = Nothing
-                Act(Open)
             End If
         Next
+    End Sub
+
+    ' Apart from the watcher, so that a message box shown by a step still closes.
+    Private Sub Driver_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Driver.Tick
+        Dim Open As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
+        If Busy OrElse Steps.Count = 0 OrElse Open.Any(Function(F) F.GetType().Name = "MessageBoxForm") Then Exit Sub
+        Dim Dialog As Form = Open.LastOrDefault(Function(F) F.Modal)
+        If Dialog Is Nothing Then Exit Sub
+        Busy = True
+        Steps.Dequeue()(Dialog)
+        Busy = False
     End Sub
 End Module

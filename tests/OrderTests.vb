@@ -1,10 +1,6 @@
 Public Class OrderTests
     Implements IDisposable
 
-    Private Shared Function Shipment(ByVal Id As String, ByVal Name As String) As String
-        Return Id & "," & Name & ",1 Main St,Springfield,12345,US,555-1234,12.5,01,Bob"
-    End Function
-
     ' Two shipments imported, 1001 with two package and two invoice rows (the second rows put in
     ' through the stand-in, as an import replaces a shipment's rows), then order.txt written by a
     ' second transfer.
@@ -14,11 +10,8 @@ Public Class OrderTests
         Drop("INV1.TXT", "1001,P-1,Widget,2,9.99,EA,US")
         Using Main As FrmLanrevio = Start()
             Main.BtnTransferData.PerformClick()
-            Dim Connection As New ADODB.Connection
-            Connection.Open("Data Source=" & Destination)
-            Connection.Execute("Insert into Package(SHIPMENTID,WGT,REFERENCE1) Values('1001','4.5','1001')")
-            Connection.Execute("Insert into Invoice(SHIPMENTID,PART_NUM,UNIT_VALUE) Values('1001','P-2','5')")
-            Connection.Close()
+            Run("Insert into Package(SHIPMENTID,WGT,REFERENCE1) Values('1001','4.5','1001')",
+                "Insert into Invoice(SHIPMENTID,PART_NUM,UNIT_VALUE) Values('1001','P-2','5')")
             Main.BtnTransferData.PerformClick()
         End Using
     End Sub
@@ -61,10 +54,7 @@ Public Class OrderTests
     Public Sub AGivenDateExportsThatDaysShipmentsOnly()
         Dim Day As String = Now.AddDays(-3).ToString("MM/dd/yyyy")
         Prepare("[CREATE ORDER.TXT FOR THE DATE]=" & Day)
-        Dim Connection As New ADODB.Connection
-        Connection.Open("Data Source=" & Destination)
-        Connection.Execute("Insert into Shipment(SHIPMENTID,REFERENCE1,ST_NAME,REFERENCE9) Values('999','999','Earlier','" & Day & "')")
-        Connection.Close()
+        Run("Insert into Shipment(SHIPMENTID,REFERENCE1,ST_NAME,REFERENCE9) Values('999','999','Earlier','" & Day & "')")
         TransferTwoShipments()
         Dim Lines() As String = Order("Order.txt")
         Assert.StartsWith("H,5,,,Earlier,", Lines.Single())

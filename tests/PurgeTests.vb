@@ -1,20 +1,17 @@
 Public Class PurgeTests
     Implements IDisposable
 
-    Private Shared Sub Insert(ByVal Connection As ADODB.Connection, ByVal Id As String, ByVal Day As Date)
-        Connection.Execute("Insert into Shipment(SHIPMENTID,REFERENCE1,REFERENCE9) Values('" & Id & "','" & Id & "','" & Day.ToString("MM/dd/yyyy") & "')")
-        Connection.Execute("Insert into Package(SHIPMENTID,WGT) Values('" & Id & "','2')")
-        Connection.Execute("Insert into Invoice(SHIPMENTID,PART_NUM) Values('" & Id & "','A')")
-    End Sub
+    Private Shared Function Rows(ByVal Id As String, ByVal Day As Date) As String()
+        Return {"Insert into Shipment(SHIPMENTID,REFERENCE1,REFERENCE9) Values('" & Id & "','" & Id & "','" & Day.ToString("MM/dd/yyyy") & "')",
+                "Insert into Package(SHIPMENTID,WGT) Values('" & Id & "','2')",
+                "Insert into Invoice(SHIPMENTID,PART_NUM) Values('" & Id & "','A')"}
+    End Function
 
     <Fact>
     Public Sub StartDeletesOldShipmentsWithTheirRowsAndBackupFiles()
         Prepare("[DELETE OLD SHIPMENTS]=30")
-        Dim Connection As New ADODB.Connection
-        Connection.Open("Data Source=" & Destination)
-        Insert(Connection, "1001", Now.AddDays(-31))
-        Insert(Connection, "1002", Now.AddDays(-29))
-        Connection.Close()
+        Run(Rows("1001", Now.AddDays(-31)))
+        Run(Rows("1002", Now.AddDays(-29)))
         Dim Backup As String = Path.Combine(Destination, "Backup")
         Directory.CreateDirectory(Backup)
         Dim OldFile As String = Path.Combine(Backup, "SSHIP1_" & Now.AddDays(-31).ToString("MMddyyyy") & "_10301599.TXT")

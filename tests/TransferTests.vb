@@ -9,12 +9,6 @@ Public Class TransferTests
         Return Main
     End Function
 
-    ' A shipment line with every mapped field: ID, name, address, city, postal, country, phone,
-    ' weight, service, contact.
-    Private Shared Function Shipment(ByVal Id As String, ByVal Name As String) As String
-        Return Id & "," & Name & ",1 Main St,Springfield,12345,US,555-1234,12.5,01,Bob"
-    End Function
-
     Private Shared Function Backup(ByVal Pattern As String) As String()
         Return Directory.GetFiles(Path.Combine(Destination, "Backup"), Pattern)
     End Function

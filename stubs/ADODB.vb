@@ -52,7 +52,6 @@ Namespace ADODB
     End Class
 
     Public Class Parameter
-        Public Property Name As String
         Public Property Value As Object
     End Class
 
@@ -70,7 +69,7 @@ Namespace ADODB
         Public ReadOnly Property Parameters As New Parameters
 
         Public Function CreateParameter(ByVal Name As String, ByVal Type As DataTypeEnum, ByVal Direction As ParameterDirectionEnum, ByVal Size As Integer, ByVal Value As Object) As Parameter
-            Return New Parameter With {.Name = Name, .Value = Value}
+            Return New Parameter With {.Value = Value}
         End Function
 
         ' Each ? outside quotes takes the next parameter's value as a quoted text.

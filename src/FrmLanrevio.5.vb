@@ -7,6 +7,7 @@ Partial Public Class FrmLanrevio
     '************************************** load data to table(Packages)********************************************************
     Private Sub LoadDataToPackagesDBF(ByVal TheRowTextLine As String, ByVal TheDelim As String, ByVal RemoveChar As String)
         Dim FinishInsert As Boolean = False ' it was created to verify if the insertion is ok or not, if it was not ok the application will try it again
+        Dim Retried As Boolean = False
         Dim SQL As String
         Dim SpreadRowArr() As String
         SpreadRowArr = Split(TheRowTextLine, TheDelim)
@@ -20,13 +21,13 @@ Partial Public Class FrmLanrevio
                 ' only the prefixed rows are deleted. Afterwards no row holds the plain ID, so the
                 ' insert below leaves one fresh set per shipment. Jet only marks dBASE rows as
                 ' deleted; they stay in the file until Pack runs.
-                SQL = "UPDATE Package SET Package.SHIPMENTID = 'D' & [Package]![SHIPMENTID] where Package.SHIPMENTID ='" & ShipmentID & "';"
+                SQL = "UPDATE Package SET Package.SHIPMENTID = 'D' & [Package]![SHIPMENTID] where Package.SHIPMENTID =?;"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, ShipmentID)
                 Application.DoEvents()
-                SQL = "DELETE FROM Package where Package.SHIPMENTID ='D" & ShipmentID & "';"
+                SQL = "DELETE FROM Package where Package.SHIPMENTID =?;"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, "D" & ShipmentID)
             Catch ex As Exception
                 MessageBox.Show("Error # 6, " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
@@ -39,6 +40,7 @@ Partial Public Class FrmLanrevio
                 ' This is set before the attempt so a successful Execute ends the loop. Any
                 ' exception, including one from RetriveTheValue, resets it and retries after 3
                 ' seconds.
+                ' A second failure is passed on to the caller.
                 FinishInsert = True
                 ' Numeric columns pass through Val, so "12abc" is stored as 12 and "abc" as 0.
                 ' Text columns are cut to 20, 10 or 35 characters. PackageDBF must hold entries 0
@@ -46,31 +48,33 @@ Partial Public Class FrmLanrevio
                 SQL = "Insert into Package" & _
                       "(SHIPMENTID,LENGTH,WIDTH,HEIGHT,WGT,DIM_WGT,OVER_SIZE,DECL_VAL,COD_AMT,CASH_ONLY,ADD_HAND,BOX_NO,REFERENCE1," & _
                       "REFERENCE2,REFERENCE3,REFERENCE4,CARTONS,SKIDS,DEL_CONF,DRY_ICE,DRYICE_WGT,DRYICE_UNT)" & _
-                      "Values('" & RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(0), 20, RemoveChar) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(1), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(2), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(3), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(4), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(5), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(6), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(7), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(8), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(9), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(10), 0, RemoveChar)) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(11), 10, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(12), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(13), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(14), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(15), 35, RemoveChar) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(16), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(17), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(18), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(19), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(20), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(21), 0, RemoveChar)) & "');"
+                      "Values(" & Mid(Replace(Space(22), " ", ",?"), 2) & ");"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(0), 20, RemoveChar), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(1), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(2), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(3), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(4), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(5), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(6), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(7), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(8), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(9), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(10), 0, RemoveChar)), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(11), 10, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(12), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(13), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(14), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(15), 35, RemoveChar), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(16), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(17), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(18), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(19), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(20), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, PackageDBF(21), 0, RemoveChar)))
             Catch ex As Exception
+                If Retried Then Throw
+                Retried = True
                 FinishInsert = False
                 Thread.Sleep(3000)
             Finally
@@ -80,6 +84,7 @@ Partial Public Class FrmLanrevio
     End Sub
     Private Sub LoadDataToInvoiceDBF(ByVal TheRowTextLine As String, ByVal TheDelim As String, ByVal RemoveChar As String)
         Dim FinishInsert As Boolean = False  ' it was created to verify if the insertion is ok or not, if it was not ok the application will try it again
+        Dim Retried As Boolean = False
         Dim SQL As String
         Dim SpreadRowArr() As String
         SpreadRowArr = Split(TheRowTextLine, TheDelim)
@@ -87,13 +92,13 @@ Partial Public Class FrmLanrevio
         ' Find if ShipmentID exists in Invoice.dbf, if exists Delete the record in InvoiceDBF and insert this new record
         If System.IO.File.Exists(txt_Output_Path.Text & "\Invoice.DBF") Then
             Try
-                SQL = "UPDATE Invoice SET Invoice.SHIPMENTID = 'D' & [Invoice]![SHIPMENTID] where Invoice.SHIPMENTID ='" & RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(0), 20, RemoveChar) & "';"
+                SQL = "UPDATE Invoice SET Invoice.SHIPMENTID = 'D' & [Invoice]![SHIPMENTID] where Invoice.SHIPMENTID =?;"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, ShipmentID)
                 Application.DoEvents()
-                SQL = "DELETE FROM Invoice where Invoice.SHIPMENTID ='D" & RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(0), 20, RemoveChar) & "';"
+                SQL = "DELETE FROM Invoice where Invoice.SHIPMENTID =?;"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, "D" & ShipmentID)
             Catch ex As Exception
                 MessageBox.Show("Error # 7, " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
@@ -108,24 +113,26 @@ Partial Public Class FrmLanrevio
                 ' characters, CTRY_ORG to 2 and COM_REMARK to 140.
                 SQL = "Insert into Invoice" & _
                       "(SHIPMENTID,INVOICE_NO,PART_NUM,PART_DESC1,PART_DESC2,PART_DESC3,NUM_UNITS,UNIT_MEAS,UNIT_VALUE, HARM_CODE,CTRY_ORG,COM_REMARK,FDA,NET_WGT,NAFTA)" & _
-                      "Values('" & RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(0), 20, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(1), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(2), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(3), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(4), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(5), 35, RemoveChar) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(6), 0, RemoveChar)) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(7), 3, RemoveChar) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(8), 0, RemoveChar)) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(9), 35, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(10), 2, RemoveChar) & "','" & _
-                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(11), 140, RemoveChar) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(12), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(13), 0, RemoveChar)) & "','" & _
-                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(14), 0, RemoveChar)) & "');"
+                      "Values(" & Mid(Replace(Space(15), " ", ",?"), 2) & ");"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(0), 20, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(1), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(2), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(3), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(4), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(5), 35, RemoveChar), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(6), 0, RemoveChar)), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(7), 3, RemoveChar), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(8), 0, RemoveChar)), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(9), 35, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(10), 2, RemoveChar), _
+                      RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(11), 140, RemoveChar), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(12), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(13), 0, RemoveChar)), _
+                      Val(RetriveTheValue(SpreadRowArr, TheRowTextLine, InvoiceDBF(14), 0, RemoveChar)))
             Catch ex As Exception
+                If Retried Then Throw
+                Retried = True
                 FinishInsert = False
                 Thread.Sleep(3000)
             Finally
@@ -175,9 +182,6 @@ Partial Public Class FrmLanrevio
         If Not RemoveChar = "" Then
             VarLength = Trim(Replace(VarLength, RemoveChar, " "))
         End If
-        ' Quotes are doubled so the value can sit inside a SQL literal. This happens before the
-        ' length cut, so each quote counts as two characters toward ReturnValueLength.
-        VarLength = Trim(Replace(VarLength, "'", "''"))
         '***************************************************************************************
         If ReturnValueLength = 0 Then
             Return VarLength
@@ -400,6 +404,17 @@ Partial Public Class FrmLanrevio
             ConnDBF = Nothing
             MessageBox.Show("Error # 18, " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+    ' Runs SQL on ConnDBF; each ? in it takes the next value, as text, as a parameter.
+    Private Sub ExecuteDBFCommand(ByVal SQL As String, ByVal ParamArray Values() As Object)
+        Dim DBFCmd As ADODB.Command = New ADODB.Command
+        DBFCmd.ActiveConnection = ConnDBF
+        DBFCmd.CommandText = SQL
+        For Each Value As Object In Values
+            Dim ValueText As String = Value & ""
+            DBFCmd.Parameters.Append(DBFCmd.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, Math.Max(Len(ValueText), 1), ValueText))
+        Next
+        DBFCmd.Execute()
     End Sub
 
 End Class

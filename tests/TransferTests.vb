@@ -79,6 +79,29 @@ Public Class TransferTests
         Assert.Equal({"555 1234"}, Column("Shipment", "ST_PHONE"))
     End Sub
 
+    <Fact>
+    Public Sub AQuoteAtTheCutLengthIsStoredAsItIs()
+        Prepare("[CREATE ORDER.TXT]=NO")
+        Dim Name As String = New String("A"c, 34) & "'"
+        Drop("SHIP1.TXT", Shipment("1001", Name), Shipment("1002", "O'Brien"))
+        Transfer().Dispose()
+        Assert.Empty(Messages)
+        Assert.Equal({Name, "O'Brien"}, Column("Shipment", "ST_NAME"))
+    End Sub
+
+    ' A shipment weight too large for TOT_WGT, or a package line without the mapped fields.
+    <Theory>
+    <InlineData("SHIP1.TXT", "1001,ACME,1 Main St,Springfield,12345,US,555-1234,123456789012345,01,Bob")>
+    <InlineData("PACK1.TXT", "1001")>
+    Public Sub ALineThatCantBeInsertedShowsError4AndItsFileStaysInTheSourceFolder(ByVal Name As String, ByVal Line As String)
+        Prepare("[CREATE ORDER.TXT]=NO")
+        Drop("SHIP1.TXT", Shipment("1001", "ACME"))
+        Drop(Name, Line)
+        Transfer().Dispose()
+        Assert.StartsWith("Error # 4, ", Messages.Single())
+        Assert.Equal({Name}, Directory.GetFiles(Source).Select(Function(F) Path.GetFileName(F)))
+    End Sub
+
     <Theory>
     <InlineData("NO", True)>
     <InlineData("YES", False)>

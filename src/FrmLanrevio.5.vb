@@ -235,36 +235,39 @@ Partial Public Class FrmLanrevio
             ' If the open fails, ConnDBF is Nothing and the first Execute throws, so this returns
             ' False and the caller retries.
             OpenDBFConnection()
-            ' The cutoff is today minus MDeleteOldShipment days, as MM/dd/yyyy text. REFERENCE9 is
-            ' compared to it as a string with <=.
-            Dim StrToDelete As String = Format(Now.AddDays(-MDeleteOldShipment), "MM/dd/yyyy")
+            ' The cutoff is today minus MDeleteOldShipment days. REFERENCE9 holds MM/dd/yyyy text, so
+            ' it is compared with <= as yyyy followed by MM/dd, which orders as the dates do.
+            Dim StrToDelete As String = Format(Now.AddDays(-MDeleteOldShipment), "yyyyMM/dd")
             'it was checked if the table exist if it does not exist it just did not delete the records.
             If InvoiceIsFieldMapped And System.IO.File.Exists(txt_Output_Path.Text & "\Invoice.DBF") Then
                 ' Invoice and Package rows are removed before Shipment rows because their
                 ' subqueries select IDs from Shipment. Deleting Shipment first would leave those
                 ' subqueries with nothing to match.
-                SQL = "DELETE FROM Invoice where Invoice.SHIPMENTID IN (Select ShipmentID from Shipment Where (Shipment.REFERENCE9<='" & StrToDelete & "'));"
+                SQL = "DELETE FROM Invoice where Invoice.SHIPMENTID IN (Select ShipmentID from Shipment Where (Right(Shipment.REFERENCE9,4) & Left(Shipment.REFERENCE9,5)<=?));"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, StrToDelete)
             End If
             'it was checked if the table exist if it does not exist it just did not delete the records.
             If PackagesIsFieldMapped And System.IO.File.Exists(txt_Output_Path.Text & "\Package.DBF") Then
-                SQL = "DELETE FROM Package where Package.SHIPMENTID IN (Select ShipmentID from Shipment Where (Shipment.REFERENCE9<='" & StrToDelete & "'));"
+                SQL = "DELETE FROM Package where Package.SHIPMENTID IN (Select ShipmentID from Shipment Where (Right(Shipment.REFERENCE9,4) & Left(Shipment.REFERENCE9,5)<=?));"
                 Application.DoEvents()
-                ConnDBF.Execute(SQL)
+                ExecuteDBFCommand(SQL, StrToDelete)
             End If
-            SQL = "Delete from Shipment.DBF where REFERENCE9<='" & StrToDelete & "';"
+            SQL = "Delete from Shipment.DBF where Right(REFERENCE9,4) & Left(REFERENCE9,5)<=?;"
             Application.DoEvents()
-            ConnDBF.Execute(SQL)
+            ExecuteDBFCommand(SQL, StrToDelete)
         Catch ex As Exception
             ShipmentPackagesInvoiceRemovedOk = False
         Finally
             ' Only after every delete succeeded is the Jet connection closed and released. The
             ' pack then runs through its own VFP OLE DB connection.
+            ' After a failure it is only closed, before the retry opens another.
             If ShipmentPackagesInvoiceRemovedOk = True Then
                 ConnDBF.Close()
                 ConnDBF = Nothing
                 RemoveOldShipmentPermanently()
+            ElseIf ConnDBF IsNot Nothing AndAlso ConnDBF.State <> ObjectStateEnum.adStateClosed Then
+                ConnDBF.Close()
             End If
         End Try
     End Function
@@ -274,10 +277,10 @@ Partial Public Class FrmLanrevio
         Try
             For Each FileNameToVerify In System.IO.Directory.GetFiles(txt_Output_Path.Text & "\Backup", "*.*")
                 ' This takes the 8 characters starting 21st from the end of the full path and
-                ' compares them as text with the cutoff in MMddyyyy.
+                ' compares them as yyyyMMdd text with the cutoff.
                 Dim FileDateToDeleteOld As String = Mid(FileNameToVerify, Len(FileNameToVerify) - 20, 8)
                 Dim DateToCompare As Date = Now
-                If FileDateToDeleteOld <= Format(DateToCompare.AddDays(-MDeleteOldShipment), "MMddyyyy") Then
+                If Strings.Right(FileDateToDeleteOld, 4) & Strings.Left(FileDateToDeleteOld, 4) <= Format(DateToCompare.AddDays(-MDeleteOldShipment), "yyyyMMdd") Then
                     System.IO.File.Delete(FileNameToVerify)
                 End If
             Next

@@ -377,7 +377,26 @@ Namespace ADODB
             Return Values
         End Function
 
-        ' The rows not marked deleted that meet the condition: [T.]COL op 'text' or
+        ' A column as it is, or columns, LEFT(COL,n) and RIGHT(COL,n) joined by & as one text.
+        Function Evaluate(ByVal Record As Byte(), ByVal Expression As String) As Object
+            Dim Terms As List(Of String) = Jet.SplitOutsideQuotes(Expression, "&"c)
+            If Terms.Count = 1 AndAlso Not Expression.Contains("(") Then Return GetValue(Record, Field(Expression))
+            Dim Text As New StringBuilder
+            For Each Term As String In Terms
+                Dim F As Match = Regex.Match(Term.Trim(), "^(LEFT|RIGHT)\(\s*([^,\s]+)\s*,\s*(\d+)\s*\)$", RegexOptions.IgnoreCase)
+                Dim Value As String = Convert.ToString(GetValue(Record, Field(If(F.Success, F.Groups(2).Value, Term))), CultureInfo.InvariantCulture)
+                If Not F.Success Then
+                    Text.Append(Value)
+                ElseIf F.Groups(1).Value.ToUpper() = "LEFT" Then
+                    Text.Append(Microsoft.VisualBasic.Left(Value, CInt(F.Groups(3).Value)))
+                Else
+                    Text.Append(Microsoft.VisualBasic.Right(Value, CInt(F.Groups(3).Value)))
+                End If
+            Next
+            Return Text.ToString()
+        End Function
+
+        ' The rows not marked deleted that meet the condition: an expression op 'text' or
         ' [T.]COL IN (Select COL from T2 Where condition); no condition takes them all.
         Function Matching(ByVal Folder As String, ByVal Condition As String) As List(Of Byte())
             Dim Live As List(Of Byte()) = Records.Where(Function(R) R(0) <> AscW("*"c)).ToList()
@@ -394,13 +413,14 @@ Namespace ADODB
                 Dim Column As DbfField = Field(M.Groups(1).Value)
                 Return Live.Where(Function(R) Wanted.Any(Function(W) Not IsDBNull(W) AndAlso Jet.Compare(GetValue(R, Column), Convert.ToString(W, CultureInfo.InvariantCulture)) = 0)).ToList()
             End If
-            M = Regex.Match(Condition, "^([\w.\[\]!]+)\s*(<=|>=|<>|=|<|>)\s*('(?:[^']|'')*')$", RegexOptions.Singleline)
+            Const Term As String = "(?:(?:LEFT|RIGHT)\(\s*[\w.\[\]!]+\s*,\s*\d+\s*\)|[\w.\[\]!]+)"
+            M = Regex.Match(Condition, "^(" & Term & "(?:\s*&\s*" & Term & ")*)\s*(<=|>=|<>|=|<|>)\s*('(?:[^']|'')*')$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not M.Success Then Throw New InvalidOperationException("Syntax error in the condition '" & Condition & "'.")
-            Dim Compared As DbfField = Field(M.Groups(1).Value)
+            Dim Compared As String = M.Groups(1).Value
             Dim Literal As String = Jet.Literals(M.Groups(3).Value)(0)
             Dim Operation As String = M.Groups(2).Value
             Return Live.Where(Function(R)
-                                  Dim Value As Object = GetValue(R, Compared)
+                                  Dim Value As Object = Evaluate(R, Compared)
                                   If IsDBNull(Value) Then Return False
                                   Dim Order As Integer = Jet.Compare(Value, Literal)
                                   Select Case Operation

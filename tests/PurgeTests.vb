@@ -12,11 +12,16 @@ Public Class PurgeTests
         Prepare("[DELETE OLD SHIPMENTS]=30")
         Run(Rows("1001", Now.AddDays(-31)))
         Run(Rows("1002", Now.AddDays(-29)))
+        ' Older, but later in its year than the cutoff is in its own.
+        Dim LastYear As New Date(Now.AddDays(-30).Year - 1, 12, 31)
+        Run(Rows("1003", LastYear))
         Dim Backup As String = Path.Combine(Destination, "Backup")
         Directory.CreateDirectory(Backup)
         Dim OldFile As String = Path.Combine(Backup, "SSHIP1_" & Now.AddDays(-31).ToString("MMddyyyy") & "_10301599.TXT")
         Dim NewFile As String = Path.Combine(Backup, "SSHIP2_" & Now.AddDays(-29).ToString("MMddyyyy") & "_10301599.TXT")
+        Dim LastYearFile As String = Path.Combine(Backup, "SSHIP3_" & LastYear.ToString("MMddyyyy") & "_10301599.TXT")
         File.WriteAllText(OldFile, "")
+        File.WriteAllText(LastYearFile, "")
         File.WriteAllText(NewFile, "")
 
         Using Main As FrmLanrevio = Start()
@@ -30,6 +35,7 @@ Public Class PurgeTests
             Assert.Equal(1, BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(Destination, Table & ".DBF")), 4))
         Next
         Assert.False(File.Exists(OldFile))
+        Assert.False(File.Exists(LastYearFile))
         Assert.True(File.Exists(NewFile))
     End Sub
 

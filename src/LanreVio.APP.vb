@@ -51,9 +51,10 @@ Partial Public Class FrmLanrevio
 
                 intCount = 0
                 Try
-                    ' Excel rows get no header skip.
+                    ' As in text files, "YES" skips the first row as a header.
                     oXL.Workbooks.Open(f_name)
                     intCount = intCount + 1
+                    If First_row_contains_column_names = "YES" Then intCount = intCount + 1
                     oSheet = oXL.Sheets(1)
                     oRng = oSheet.UsedRange
 
@@ -80,7 +81,8 @@ Partial Public Class FrmLanrevio
                         intCount = intCount + 1
                     Loop
                 Catch ex As Exception
-                    ' This error is shown but not passed on, so MoveFileToBackup keeps its value.
+                    ' A failed import keeps the file from being moved to backup.
+                    Me.MoveFileToBackup = False
                     ErrMsg = "Error # 3, " & ex.Message
                     MessageBox.Show(ErrMsg, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Finally

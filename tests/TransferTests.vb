@@ -151,6 +151,17 @@ Public Class TransferTests
         Assert.Single(Backup("SShipments_" & Now.ToString("MMddyyyy") & "_????????.xls"))
     End Sub
 
+    <Fact>
+    Public Sub AnXlsHeaderRowIsSkippedAndABrokenWorkbookStaysInTheSourceFolder()
+        Prepare("[CREATE ORDER.TXT]=NO", "[SHIPMENT FILE NAME AND EXTENTION]=*.xls", "[SHIPMENT HEADER]=YES")
+        File.Copy(Repo("tests", "data", "Shipments.xls"), Path.Combine(Source, "Shipments.xls"))
+        File.WriteAllText(Path.Combine(Source, "Broken.xls"), "not a workbook")
+        Transfer().Dispose()
+        Assert.StartsWith("Error # 3, ", Messages.Single())
+        Assert.Equal({"1002", "1003"}, Column("Shipment", "REFERENCE1"))
+        Assert.Equal({Path.Combine(Source, "Broken.xls")}, Directory.GetFiles(Source))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CleanUp()
     End Sub

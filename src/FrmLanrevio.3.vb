@@ -301,6 +301,8 @@ Partial Public Class FrmLanrevio
         ' throws if the target name already exists.
         tmpf = BackupDir & "\" & RetrieveFileNameNoExtensionNoPath(fname, TypeOfFileSHP) & "_" & Format(Now(), "MMddyyyy_HHmmssff") & Microsoft.VisualBasic.Right(fname, 4)
 
+        ' The start-up purge makes the folder; with the purge off it is made here.
+        System.IO.Directory.CreateDirectory(BackupDir)
         System.IO.File.Move(fname, tmpf) 'move the received file to backup folder and rename it
         ' RecordCount must already include the header row before this call. The count is then
         ' reduced by one to drop that row.

@@ -98,18 +98,20 @@ Partial Public Class FrmLanrevio
         ' Or evaluates both checks, so MiscSettingOK runs even when loading settings failed.
         If Not LoadSettingFromSchema() Or Not MiscSettingOK() Then
             Me.Close()
+            Exit Sub
         ElseIf MDeleteOldShipment > 0 Then
             RemoveOldShipmentPackagesInvoiceandCreateBackupDir()
-            Dim TimerSettingFile As String
-            TimerSettingFile = System.Windows.Forms.Application.StartupPath & "\TimerSetting.txt"
-            If System.IO.File.Exists(TimerSettingFile) = True Then
-                ' Existence is checked against the startup path, but only the bare file name is
-                ' passed on.
-                LoadTheTimerSetting("TimerSetting.txt")
-            Else
-                TimerAutoProcess.Enabled = False
-                TimerCheckBox.Checked = False
-            End If
+        End If
+        ' The saved schedule is loaded whether or not the purge runs.
+        Dim TimerSettingFile As String
+        TimerSettingFile = System.Windows.Forms.Application.StartupPath & "\TimerSetting.txt"
+        If System.IO.File.Exists(TimerSettingFile) = True Then
+            ' Existence is checked against the startup path, but only the bare file name is
+            ' passed on.
+            LoadTheTimerSetting("TimerSetting.txt")
+        Else
+            TimerAutoProcess.Enabled = False
+            TimerCheckBox.Checked = False
         End If
     End Sub
 

@@ -62,9 +62,12 @@ Public Class ScheduleTests
         Assert.False(File.Exists(Beside("TimerSetting.txt")))
     End Sub
 
-    <Fact>
-    Public Sub ATickOnASavedDayAndTimeRunsTheTransfer()
-        Prepare()
+    ' With the purge off too, which then neither loads the schedule nor makes the Backup folder.
+    <Theory>
+    <InlineData("30")>
+    <InlineData("0")>
+    Public Sub ATickOnASavedDayAndTimeRunsTheTransfer(ByVal PurgeDays As String)
+        Prepare("[DELETE OLD SHIPMENTS]=" & PurgeDays)
         ' Written as the dialog's list writes times, without a leading zero before 10:00.
         SaveTimerSetting("[At]", Now.ToString("H:mm") & "=0", Now.AddMinutes(1).ToString("H:mm") & "=1")
         Drop("SHIP1.TXT", Shipment("1001", "ACME"))
@@ -73,6 +76,7 @@ Public Class ScheduleTests
             Tick(Main.TimerAutoProcess)
         End Using
         Assert.Equal({"1001"}, Column("Shipment", "REFERENCE1"))
+        Assert.Single(Directory.GetFiles(Path.Combine(Destination, "Backup")))
     End Sub
 
     <Theory>

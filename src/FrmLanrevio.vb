@@ -301,14 +301,14 @@ Partial Public Class FrmLanrevio
     ''' </summary>
     Private Sub TimerCheckBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckBox.Click
 
-        Dim P As New FrmTimerSetup
-
         If TimerCheckBox.Checked = True Then
+            Dim P As New FrmTimerSetup
             ' A Windows Forms timer keeps ticking while a modal dialog is open, so it is stopped
             ' first to keep a scheduled run from starting during setup.
             TimerAutoProcess.Enabled = False
             TimerSetUpFileName = "TimerSetting.txt"
             Dim _TimerAutoProcess As DialogResult = P.ShowDialog
+            P.Dispose()
             ' Whether the schedule is loaded depends only on the settings file existing beside the
             ' executable, not on how the dialog was closed.
             If System.IO.File.Exists(Application.StartupPath & "\" & TimerSetUpFileName) = True Then

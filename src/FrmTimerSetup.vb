@@ -167,9 +167,11 @@ Partial Public Class FrmTimerSetup
         If Trim(Error_Msg) = "" Then
             TheModalresult = True
             Dim i As Integer
-            ' False overwrites the whole file on each save.
-            Dim Writer As System.IO.StreamWriter = New System.IO.StreamWriter(Application.StartupPath & "\" & FrmLanrevio.TimerSetUpFileName, False)
+            Dim Writer As System.IO.StreamWriter = Nothing
             Try
+                ' False overwrites the whole file on each save.
+                ' A file that can't be opened shows Error # 2.
+                Writer = New System.IO.StreamWriter(Application.StartupPath & "\" & FrmLanrevio.TimerSetUpFileName, False)
                 'write all the values in the drop down
 
                 Writer.WriteLine("[Note]")
@@ -209,7 +211,9 @@ Partial Public Class FrmTimerSetup
                 TheModalresult = False
                 MessageBox.Show("Error # 2, " & myError.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
-                Writer.Close()
+                If Writer IsNot Nothing Then
+                    Writer.Close()
+                End If
                 Writer = Nothing
             End Try
         Else
@@ -241,7 +245,7 @@ Partial Public Class FrmTimerSetup
             Else
                 If Trim(TxtBoxMints.Text) = "" OrElse Trim(DPickerStartTime.Text) = "" OrElse Trim(DPickerEndTime.Text = "") Then
                     ErrorMsg = "Make sure you fill out all fields from Run Every"
-                ElseIf Trim(DPickerStartTime.Text) = Trim(DPickerEndTime.Text) Then
+                ElseIf ChkBoxExcludeTime.Checked AndAlso Trim(DPickerStartTime.Text) = Trim(DPickerEndTime.Text) Then
                     ErrorMsg = "From and To time can not be equal"
                 End If
             End If

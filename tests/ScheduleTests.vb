@@ -62,6 +62,46 @@ Public Class ScheduleTests
         Assert.False(File.Exists(Beside("TimerSetting.txt")))
     End Sub
 
+    <Fact>
+    Public Sub FrequentlyWithoutExcludedHoursSavesWhateverTimesThePickersShow()
+        Prepare()
+        Using Main As FrmLanrevio = Start()
+            Steps.Enqueue(Sub(Dialog)
+                              Dim Setup As FrmTimerSetup = DirectCast(Dialog, FrmTimerSetup)
+                              Setup.CheckedListBox1.SetItemChecked(2, True)
+                              Setup.RdBtnFrequently.Checked = True
+                              Setup.TxtBoxMints.Text = "5"
+                              Setup.DPickerStartTime.Value = Setup.DPickerEndTime.Value
+                              Setup.BtnOk.PerformClick()
+                          End Sub)
+            Click(Main.TimerCheckBox)
+            Assert.Equal(300000, Main.TimerAutoProcess.Interval)
+        End Using
+        Assert.Empty(Messages)
+        Assert.Equal({"[Frequently]", "Run the process every=5", "Exclude Time=No"}, File.ReadAllLines(Beside("TimerSetting.txt")).Skip(10))
+    End Sub
+
+    <Fact>
+    Public Sub ASettingsFileThatCantBeWrittenShowsError2()
+        Prepare()
+        Directory.CreateDirectory(Beside("TimerSetting.txt"))
+        Try
+            Using Main As FrmLanrevio = Start()
+                Steps.Enqueue(Sub(Dialog)
+                                  Dim Setup As FrmTimerSetup = DirectCast(Dialog, FrmTimerSetup)
+                                  Setup.CheckedListBox1.SetItemChecked(2, True)
+                                  Setup.CheckedListBox2.SetItemChecked(0, True)
+                                  Setup.BtnOk.PerformClick()
+                              End Sub)
+                Click(Main.TimerCheckBox)
+                Assert.False(Main.TimerCheckBox.Checked)
+            End Using
+            Assert.StartsWith("Error # 2, ", Messages.Single())
+        Finally
+            Directory.Delete(Beside("TimerSetting.txt"))
+        End Try
+    End Sub
+
     ' With the purge off too, which then neither loads the schedule nor makes the Backup folder.
     <Theory>
     <InlineData("30")>

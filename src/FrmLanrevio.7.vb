@@ -47,17 +47,16 @@ Partial Public Class FrmLanrevio
         ShipmentCmd.Parameters.Append(ShipmentCmd.CreateParameter("REFERENCE9", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, Math.Max(Len(OrderDateText), 1), OrderDateText))
         objVfpRecordSet1 = ShipmentCmd.Execute()
 
-        ' Appends only when the file already exists and the flag is exactly "YES", which is
-        ' case-sensitive. In every other case the file is created or overwritten. The writer is
-        ' opened before the Try, so a failure here leaves the method without the Error # 19
-        ' message.
-        If File.Exists(txt_Output_Path.Text & "\" & RenameOrderTxt) And Append_To_OrderTxt = "YES" Then
-            objReader = New StreamWriter(txt_Output_Path.Text & "\" & RenameOrderTxt, True)
-        Else
-            objReader = New StreamWriter(txt_Output_Path.Text & "\" & RenameOrderTxt, False)
-        End If
-
         Try
+            ' Appends only when the file already exists and the flag is exactly "YES", which is
+            ' case-sensitive. In every other case the file is created or overwritten. The writer is
+            ' opened inside the Try, so a failure here shows the Error # 19
+            ' message.
+            If File.Exists(txt_Output_Path.Text & "\" & RenameOrderTxt) And Append_To_OrderTxt = "YES" Then
+                objReader = New StreamWriter(txt_Output_Path.Text & "\" & RenameOrderTxt, True)
+            Else
+                objReader = New StreamWriter(txt_Output_Path.Text & "\" & RenameOrderTxt, False)
+            End If
 
             While objVfpRecordSet1.EOF = False
                 RecordCount = RecordCount + 1
@@ -170,8 +169,13 @@ Partial Public Class FrmLanrevio
                         Cash_Only = Convert.ToString(VfpRecordsetPieces.Fields.Item("CASH_ONLY").Value)
                         Add_Hand = Convert.ToString(VfpRecordsetPieces.Fields.Item("ADD_HAND").Value)
                         Del_Conf = Convert.ToString(VfpRecordsetPieces.Fields.Item("DEL_CONF").Value)
-                        DG_Exempt = CStr(VfpRecordsetPieces.Fields.Item("DG_EXEMPT").Value)
-                        Dry_Ice = CStr(VfpRecordsetPieces.Fields.Item("Dry_Ice").Value)
+                        ' A null flag keeps its "False" default.
+                        If Not IsDBNull(VfpRecordsetPieces.Fields.Item("DG_EXEMPT").Value) Then
+                            DG_Exempt = CStr(VfpRecordsetPieces.Fields.Item("DG_EXEMPT").Value)
+                        End If
+                        If Not IsDBNull(VfpRecordsetPieces.Fields.Item("Dry_Ice").Value) Then
+                            Dry_Ice = CStr(VfpRecordsetPieces.Fields.Item("Dry_Ice").Value)
+                        End If
                         DryIce_Wgt = Convert.ToString(VfpRecordsetPieces.Fields.Item("DryIce_Wgt").Value)
                         DryIce_Unt = Convert.ToString(VfpRecordsetPieces.Fields.Item("DryIce_Unt").Value)
 
@@ -251,7 +255,9 @@ Partial Public Class FrmLanrevio
             ConnDBF = Nothing
             ' Closing the writer flushes its buffered lines to disk. Without this, the end of the
             ' file can be lost.
-            objReader.Close()
+            If objReader IsNot Nothing Then
+                objReader.Close()
+            End If
             objReader = Nothing
         End Try
 

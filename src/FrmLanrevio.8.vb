@@ -34,9 +34,10 @@ Partial Public Class FrmLanrevio
     End Function
 
 
-    Private Function ConvertBToInt(ByVal ConvertBooleanField As Boolean) As Integer
+    Private Function ConvertBToInt(ByVal ConvertBooleanField As Object) As Integer
         Dim ConvToInt As Integer
-        ConvToInt = Convert.ToString(Convert.ToInt16(ConvertBooleanField))
+        ' A null field counts as False.
+        ConvToInt = Convert.ToString(Convert.ToInt16(Not IsDBNull(ConvertBooleanField) AndAlso CBool(ConvertBooleanField)))
         Return ConvToInt
 
     End Function

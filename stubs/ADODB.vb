@@ -172,15 +172,8 @@ Namespace ADODB
                     For Each Assignment As String In Assignments
                         Dim Equal As Integer = Assignment.IndexOf("="c)
                         If Equal < 0 Then Throw New InvalidOperationException("Syntax error in UPDATE statement.")
-                        Dim Value As New StringBuilder
-                        For Each Term As String In SplitOutsideQuotes(Assignment.Substring(Equal + 1), "&"c)
-                            If Term.Trim().StartsWith("'") Then
-                                Value.Append(Literals(Term)(0))
-                            Else
-                                Value.Append(Convert.ToString(Table.GetValue(Record, Table.Field(Term)), CultureInfo.InvariantCulture))
-                            End If
-                        Next
-                        NewValues.Add(New KeyValuePair(Of DbfField, String)(Table.Field(Assignment.Substring(0, Equal)), Value.ToString()))
+                        Dim Value As String = Convert.ToString(Table.Evaluate(Record, Assignment.Substring(Equal + 1)), CultureInfo.InvariantCulture)
+                        NewValues.Add(New KeyValuePair(Of DbfField, String)(Table.Field(Assignment.Substring(0, Equal)), Value))
                     Next
                     For Each NewValue As KeyValuePair(Of DbfField, String) In NewValues
                         Table.SetValue(Record, NewValue.Key, NewValue.Value)
@@ -377,12 +370,17 @@ Namespace ADODB
             Return Values
         End Function
 
-        ' A column as it is, or columns, LEFT(COL,n) and RIGHT(COL,n) joined by & as one text.
+        ' A column as it is, or 'text', columns, LEFT(COL,n) and RIGHT(COL,n) joined by & as one
+        ' text.
         Function Evaluate(ByVal Record As Byte(), ByVal Expression As String) As Object
             Dim Terms As List(Of String) = Jet.SplitOutsideQuotes(Expression, "&"c)
-            If Terms.Count = 1 AndAlso Not Expression.Contains("(") Then Return GetValue(Record, Field(Expression))
+            If Terms.Count = 1 AndAlso Not Expression.Contains("(") AndAlso Not Expression.Contains("'") Then Return GetValue(Record, Field(Expression))
             Dim Text As New StringBuilder
             For Each Term As String In Terms
+                If Term.Trim().StartsWith("'") Then
+                    Text.Append(Jet.Literals(Term)(0))
+                    Continue For
+                End If
                 Dim F As Match = Regex.Match(Term.Trim(), "^(LEFT|RIGHT)\(\s*([^,\s]+)\s*,\s*(\d+)\s*\)$", RegexOptions.IgnoreCase)
                 Dim Value As String = Convert.ToString(GetValue(Record, Field(If(F.Success, F.Groups(2).Value, Term))), CultureInfo.InvariantCulture)
                 If Not F.Success Then

@@ -9,10 +9,10 @@ Partial Public Class FrmLanrevio
     Inherits System.Windows.Forms.Form
 
     Private Sub LoadTheTimerSetting(ByVal TimerSetUpFileNameTxt As String)
-        Dim Timer As String
+        Dim TimerLine As String
         Dim FileLoc As String
         Dim I As Integer
-        Dim Frequently As Boolean
+        Dim Days As Boolean
         Dim At As Boolean
         Dim line() As String
         Dim FCmBoxInterval As Integer
@@ -29,46 +29,46 @@ Partial Public Class FrmLanrevio
             ' The interval defaults to 1 minute when the file has no [FREQUENTLY] section.
             FCmBoxInterval = 1
 
-            Frequently = False
+            Days = False
             At = False
 
             Try
                 Do While objStreamReader.Peek() <> -1
-                    Timer = objStreamReader.ReadLine()
-                    Timer = Trim(UCase(Timer))
+                    TimerLine = objStreamReader.ReadLine()
+                    TimerLine = Trim(UCase(TimerLine))
                     ' Lines and headers are trimmed and upper-cased before matching, so the
                     ' headers are case-insensitive and stored values come out upper case.
-                    Select Case Timer
+                    Select Case TimerLine
                         ' A blank line ends a [DAYS] or [AT] list.
                         Case ""
-                            Frequently = False
+                            Days = False
                             At = False
                         Case "[TIMER]"
-                            Timer = objStreamReader.ReadLine()
-                            Timer = Trim(UCase(Timer))
-                            line = Split(Timer, "=")
+                            TimerLine = objStreamReader.ReadLine()
+                            TimerLine = Trim(UCase(TimerLine))
+                            line = Split(TimerLine, "=")
                             ' The line after [TIMER] must look like key=TRUE or key=FALSE. Any
                             ' other value makes Convert.ToBoolean throw.
                             TimerCheckBox.Checked = Convert.ToBoolean(Trim(line(1)))
                         Case "[DAYS]"
                             I = 0
-                            Frequently = True
+                            Days = True
                             ' This reads the first list entry. The flag check below stores it, and
                             ' each following line is stored too until a blank line.
-                            Timer = objStreamReader.ReadLine()
+                            TimerLine = objStreamReader.ReadLine()
                         Case "[AT]"
                             I = 0
                             At = True
-                            Timer = objStreamReader.ReadLine()
+                            TimerLine = objStreamReader.ReadLine()
                         Case "[FREQUENTLY]"
-                            Timer = objStreamReader.ReadLine()
-                            Timer = Trim(UCase(Timer))
-                            line = Split(Timer, "=")
+                            TimerLine = objStreamReader.ReadLine()
+                            TimerLine = Trim(UCase(TimerLine))
+                            line = Split(TimerLine, "=")
                             FCmBoxInterval = Val(Trim(line(1)))
 
-                            Timer = objStreamReader.ReadLine()
-                            Timer = Trim(UCase(Timer))
-                            line = Split(Timer, "=")
+                            TimerLine = objStreamReader.ReadLine()
+                            TimerLine = Trim(UCase(TimerLine))
+                            line = Split(TimerLine, "=")
 
                             RunAtOrFrequently = "FREQUENTLY"
                             Exclude_Time = UCase(Trim(line(1)))
@@ -76,25 +76,25 @@ Partial Public Class FrmLanrevio
                             ' Only when this is YES are the next two lines read as the start and
                             ' end of the excluded time.
                             If Exclude_Time = "YES" Then
-                                Timer = objStreamReader.ReadLine()
-                                Timer = Trim(UCase(Timer))
-                                line = Split(Timer, "=")
+                                TimerLine = objStreamReader.ReadLine()
+                                TimerLine = Trim(UCase(TimerLine))
+                                line = Split(TimerLine, "=")
                                 DPicker_StartTime = Trim(line(1))
 
-                                Timer = objStreamReader.ReadLine()
-                                Timer = Trim(UCase(Timer))
-                                line = Split(Timer, "=")
+                                TimerLine = objStreamReader.ReadLine()
+                                TimerLine = Trim(UCase(TimerLine))
+                                line = Split(TimerLine, "=")
                                 DPicker_EndTime = Trim(line(1))
                             End If
                     End Select
                     ' Only the text before "=" is kept for each entry.
-                    If Frequently Then
-                        line = Split(Timer, "=")
+                    If Days Then
+                        line = Split(TimerLine, "=")
                         T_Days(I) = Trim(line(0))
                         I += 1
                     End If
                     If At Then
-                        line = Split(Timer, "=")
+                        line = Split(TimerLine, "=")
                         RunAtOrFrequently = "AT"
                         T_AT(I) = Trim(line(0))
                         I += 1

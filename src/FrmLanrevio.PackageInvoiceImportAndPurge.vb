@@ -145,10 +145,10 @@ Partial Public Class FrmLanrevio
         If Trim(PositionNum) = "" Then
             Return ""
         End If
-        Dim SpreadCell() As String
-        Dim LengthToSubstr() As String, VarLength As String
+        Dim PositionParts() As String
+        Dim LengthToSubstr() As String, TheValue As String
         Dim i As Integer = 0
-        VarLength = ""
+        TheValue = ""
         PositionNum = Trim(PositionNum)
         '************************************************
         '  Examples of PositionNum
@@ -158,35 +158,35 @@ Partial Public Class FrmLanrevio
         '   17&''HAWB''    ==> Concatenate the values in the 17th position and the HAWB value
         '   '(118,9)'      ==> Sub-string of RowTextLine between the 118 and 118+9=127 postions
         '************************************************
-        SpreadCell = Split(PositionNum, "&")
-        For i = 0 To SpreadCell.Length - 1
-            If Strings.Left(SpreadCell(i), 1) = "'" Then
+        PositionParts = Split(PositionNum, "&")
+        For i = 0 To PositionParts.Length - 1
+            If Strings.Left(PositionParts(i), 1) = "'" Then
                 ' A part starting with a quote is literal text. Every part is joined with one
                 ' space, so 17&''HAWB'' with cell 17 = "AB" gives "AB HAWB".
-                VarLength = Trim(VarLength & " " & Trim(Replace(SpreadCell(i), "'", "")))
-            ElseIf Strings.Left(SpreadCell(i), 1) = "(" Then
-                SpreadCell(i) = Replace(SpreadCell(i), "(", "")
-                SpreadCell(i) = Trim(Replace(SpreadCell(i), ")", ""))
-                LengthToSubstr = Split(SpreadCell(i), ",")
+                TheValue = Trim(TheValue & " " & Trim(Replace(PositionParts(i), "'", "")))
+            ElseIf Strings.Left(PositionParts(i), 1) = "(" Then
+                PositionParts(i) = Replace(PositionParts(i), "(", "")
+                PositionParts(i) = Trim(Replace(PositionParts(i), ")", ""))
+                LengthToSubstr = Split(PositionParts(i), ",")
                 ' The offset is zero-based. '(118,9)' becomes Mid(Read_Line, 119, 9), which is
                 ' characters 119 to 127 counted from 1.
-                VarLength = Trim(VarLength & " " & Trim(Mid(Read_Line, LengthToSubstr(0) + 1, LengthToSubstr(1))))
+                TheValue = Trim(TheValue & " " & Trim(Mid(Read_Line, LengthToSubstr(0) + 1, LengthToSubstr(1))))
             Else
                 ' A position beyond the split array, or a part that is not a number, throws here.
-                VarLength = Trim(VarLength & " " & Trim(str_Array(CInt(SpreadCell(i)))))
+                TheValue = Trim(TheValue & " " & Trim(str_Array(CInt(PositionParts(i)))))
             End If
         Next
         '********************************************************************************************************************
         'remove an SINGLE CHARACTER STRING OR MANY CHARACHTERS STRING depends user configuration in Function Configuration
         '********************************************************************************************************************
         If Not RemoveChar = "" Then
-            VarLength = Trim(Replace(VarLength, RemoveChar, " "))
+            TheValue = Trim(Replace(TheValue, RemoveChar, " "))
         End If
         '***************************************************************************************
         If ReturnValueLength = 0 Then
-            Return VarLength
+            Return TheValue
         Else
-            Return Trim(Strings.Left(VarLength, ReturnValueLength))
+            Return Trim(Strings.Left(TheValue, ReturnValueLength))
         End If
     End Function
     Private Function MiscSettingOK() As Boolean

@@ -302,13 +302,13 @@ Partial Public Class FrmLanrevio
     Private Sub TimerCheckBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckBox.Click
 
         If TimerCheckBox.Checked = True Then
-            Dim P As New FrmTimerSetup
+            Dim TimerSetupForm As New FrmTimerSetup
             ' A Windows Forms timer keeps ticking while a modal dialog is open, so it is stopped
             ' first to keep a scheduled run from starting during setup.
             TimerAutoProcess.Enabled = False
             TimerSetUpFileName = "TimerSetting.txt"
-            Dim _TimerAutoProcess As DialogResult = P.ShowDialog
-            P.Dispose()
+            TimerSetupForm.ShowDialog()
+            TimerSetupForm.Dispose()
             ' Whether the schedule is loaded depends only on the settings file existing beside the
             ' executable, not on how the dialog was closed.
             If System.IO.File.Exists(Application.StartupPath & "\" & TimerSetUpFileName) = True Then

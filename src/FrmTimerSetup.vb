@@ -152,9 +152,9 @@ Partial Public Class FrmTimerSetup
 
     End Sub
 
-    Private Sub TextBox1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtBoxMints.KeyPress
+    Private Sub TxtBoxMints_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtBoxMints.KeyPress
         ' Only digits and Backspace reach the box.
-        If Char.IsNumber(e.KeyChar) OrElse e.KeyChar = Microsoft.VisualBasic.ChrW(8) Then ' 8 is the Backspace key
+        If Char.IsNumber(e.KeyChar) OrElse e.KeyChar = ControlChars.Back Then
             e.Handled = False
         Else
             e.Handled = True

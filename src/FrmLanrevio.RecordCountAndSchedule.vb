@@ -30,15 +30,13 @@ Partial Public Class FrmLanrevio
         End Try
 
 
-        Return (CType(RecCount, Integer))
+        Return RecCount
     End Function
 
 
     Private Function ConvertBToInt(ByVal ConvertBooleanField As Object) As Integer
-        Dim ConvToInt As Integer
         ' A null field counts as False.
-        ConvToInt = Convert.ToString(Convert.ToInt16(Not IsDBNull(ConvertBooleanField) AndAlso CBool(ConvertBooleanField)))
-        Return ConvToInt
+        Return Convert.ToInt16(Not IsDBNull(ConvertBooleanField) AndAlso CBool(ConvertBooleanField))
 
     End Function
 

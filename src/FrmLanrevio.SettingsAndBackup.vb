@@ -290,7 +290,7 @@ Partial Public Class FrmLanrevio
 
     Private Sub RenameThenMoveTheFilesToTheBackupDir(ByVal fname As String, ByVal BackUp_First_row_contains_column_names As String, ByVal TypeOfFileSHP As Char)
         Dim BackupDir As String
-        Dim tmpf As String
+        Dim BackupFileName As String
 
         ' The backup folder is the Backup subfolder of the output path shown in txt_Output_Path.
         BackupDir = txt_Output_Path.Text & "\" & "Backup"
@@ -299,11 +299,11 @@ Partial Public Class FrmLanrevio
         ' four characters of fname. For example, "C:\in\SHIP.TXT" with type 'S' becomes
         ' "SSHIP_<stamp>.TXT". The stamp is only as fine as hundredths of a second, and File.Move
         ' throws if the target name already exists.
-        tmpf = BackupDir & "\" & RetrieveFileNameNoExtensionNoPath(fname, TypeOfFileSHP) & "_" & Format(Now(), "MMddyyyy_HHmmssff") & Microsoft.VisualBasic.Right(fname, 4)
+        BackupFileName = BackupDir & "\" & RetrieveFileNameNoExtensionNoPath(fname, TypeOfFileSHP) & "_" & Format(Now(), "MMddyyyy_HHmmssff") & Microsoft.VisualBasic.Right(fname, 4)
 
         ' The start-up purge makes the folder; with the purge off it is made here.
         System.IO.Directory.CreateDirectory(BackupDir)
-        System.IO.File.Move(fname, tmpf) 'move the received file to backup folder and rename it
+        System.IO.File.Move(fname, BackupFileName) 'move the received file to backup folder and rename it
         ' RecordCount must already include the header row before this call. The count is then
         ' reduced by one to drop that row.
         If BackUp_First_row_contains_column_names = "YES" Then RecordCount = RecordCount - 1

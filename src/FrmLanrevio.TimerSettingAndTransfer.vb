@@ -15,7 +15,7 @@ Partial Public Class FrmLanrevio
         Dim Days As Boolean
         Dim At As Boolean
         Dim line() As String
-        Dim FCmBoxInterval As Integer
+        Dim IntervalMinutes As Integer
 
 
         ' The settings file is looked up in the application's startup folder. If it is missing,
@@ -27,7 +27,7 @@ Partial Public Class FrmLanrevio
             objStreamReader = New StreamReader(FileLoc)
             I = 0
             ' The interval defaults to 1 minute when the file has no [FREQUENTLY] section.
-            FCmBoxInterval = 1
+            IntervalMinutes = 1
 
             Days = False
             At = False
@@ -64,7 +64,7 @@ Partial Public Class FrmLanrevio
                             TimerLine = objStreamReader.ReadLine()
                             TimerLine = Trim(UCase(TimerLine))
                             line = Split(TimerLine, "=")
-                            FCmBoxInterval = Val(Trim(line(1)))
+                            IntervalMinutes = Val(Trim(line(1)))
 
                             TimerLine = objStreamReader.ReadLine()
                             TimerLine = Trim(UCase(TimerLine))
@@ -103,7 +103,7 @@ Partial Public Class FrmLanrevio
 
                 ' This runs only if the whole file was read without error. The Finally block
                 ' closes the reader either way.
-                PerformTimerSetUp(TimerSetUpFileNameTxt, FCmBoxInterval)
+                PerformTimerSetUp(TimerSetUpFileNameTxt, IntervalMinutes)
             Finally
                 objStreamReader.Close()
                 objStreamReader = Nothing
@@ -112,11 +112,11 @@ Partial Public Class FrmLanrevio
 
     End Sub
 
-    Private Sub PerformTimerSetUp(ByVal TimerSetUpFileNameTxt As String, ByVal FCmBoxInterval As String)
+    Private Sub PerformTimerSetUp(ByVal TimerSetUpFileNameTxt As String, ByVal IntervalMinutes As String)
         If TimerCheckBox.Checked Then
             ' Minutes are converted to milliseconds, so 5 becomes 300000. A value of 0 or a
             ' non-numeric value gives 0, which the Timer rejects.
-            TimerAutoProcess.Interval = (FCmBoxInterval * 60) * 1000
+            TimerAutoProcess.Interval = (IntervalMinutes * 60) * 1000
             TimerAutoProcess.Enabled = True
         End If
 
